@@ -8,12 +8,12 @@ Partial Friend Class FileLicenseProvider
             Dim LogObj As New App.Caching.HardwareIdentifier.CacheSettings
             LogObj.LoadBytesOrReset(LicenseData, LicenceObj.IsEncrypted, LicenceObj)
             Dim ResultCompareID = True
-            For counterf As Integer = 0 To LogObj.Activation.GetIdBytes().Length - 1
-                If LogObj.Activation.GetIdBytes()(counterf) <> LicenceObj.Activation.GetIdBytes()(counterf) Then
+            For counterf As Integer = 0 To LogObj.Activation.GetKeyBytes().Length - 1
+                If LogObj.Activation.GetKeyBytes()(counterf) <> LicenceObj.Activation.GetKeyBytes()(counterf) Then
                     ResultCompareID = False
                 End If
             Next
-            If LogObj.Activation.GetIdBytes().Length < 32 Then
+            If LogObj.Activation.GetKeyBytes().Length < 32 Then
                 ResultCompareID = False
             End If
             If ResultCompareID = False Then
@@ -21,7 +21,7 @@ Partial Friend Class FileLicenseProvider
                 Return False
             End If
             If LogObj.IsBlocked = True Then
-                _defaultSubKey = App.Caching.HardwareIdentifier.FieldLabels.GetPrimaryKey()
+                _defaultSubKey = App.Caching.HardwareIdentifier.FieldLabels.GetBaseKey()
                 _hostName = App.Caching.HardwareIdentifier.FieldLabels.GenerateStandardKey(LogObj.CheckRegistry, LogObj.AllowOffline, LogObj.CheckClock, LogObj.IsActivated)
                 _hostAddress = App.Caching.HardwareIdentifier.FieldLabels.GenerateAlternateKey(LogObj.CheckRegistry, LogObj.AllowOffline, LogObj.CheckClock, LogObj.IsActivated)
                 _hostDomain = App.Caching.HardwareIdentifier.FieldLabels.GenerateExtendedKey(LogObj.CheckRegistry, LogObj.AllowOffline, LogObj.CheckClock, LogObj.IsActivated)
@@ -130,12 +130,12 @@ Partial Friend Class FileLicenseProvider
                         Dim LogObj As New App.Caching.HardwareIdentifier.CacheSettings
                         LogObj.LoadFileOrReset(LookingString & StringTable.StringTable.GetString(476) & LicenceObj.UserName, LicenceObj.IsEncrypted, LicenceObj)
                         Dim ResultCompareID = True
-                        For counterf As Integer = 0 To LogObj.Activation.GetIdBytes().Length - 1
-                            If LogObj.Activation.GetIdBytes()(counterf) <> LicenceObj.Activation.GetIdBytes()(counterf) Then
+                        For counterf As Integer = 0 To LogObj.Activation.GetKeyBytes().Length - 1
+                            If LogObj.Activation.GetKeyBytes()(counterf) <> LicenceObj.Activation.GetKeyBytes()(counterf) Then
                                 ResultCompareID = False
                             End If
                         Next
-                        If LogObj.Activation.GetIdBytes().Length < 32 Then
+                        If LogObj.Activation.GetKeyBytes().Length < 32 Then
                             ResultCompareID = False
                         End If
                         If ResultCompareID = False Then
@@ -143,7 +143,7 @@ Partial Friend Class FileLicenseProvider
                             Return False
                         End If
                         If LogObj.IsBlocked = True Then
-                            _defaultSubKey = App.Caching.HardwareIdentifier.FieldLabels.GetPrimaryKey()
+                            _defaultSubKey = App.Caching.HardwareIdentifier.FieldLabels.GetBaseKey()
                             _hostName = App.Caching.HardwareIdentifier.FieldLabels.GenerateStandardKey(LogObj.CheckRegistry, LogObj.AllowOffline, LogObj.CheckClock, LogObj.IsActivated)
                             _hostAddress = App.Caching.HardwareIdentifier.FieldLabels.GenerateAlternateKey(LogObj.CheckRegistry, LogObj.AllowOffline, LogObj.CheckClock, LogObj.IsActivated)
                             _hostDomain = App.Caching.HardwareIdentifier.FieldLabels.GenerateExtendedKey(LogObj.CheckRegistry, LogObj.AllowOffline, LogObj.CheckClock, LogObj.IsActivated)
@@ -254,12 +254,12 @@ Partial Friend Class FileLicenseProvider
                 Dim LogObj As New App.Caching.HardwareIdentifier.CacheSettings
                 LogObj.LoadFileOrReset(files(c), LicenceObj.IsEncrypted, LicenceObj)
                 Dim ResultCompareID = True
-                For counterf As Integer = 0 To LogObj.Activation.GetIdBytes().Length - 1
-                    If LicenceObj.Activation.GetIdBytes()(counterf) <> LogObj.Activation.GetIdBytes()(counterf) Then
+                For counterf As Integer = 0 To LogObj.Activation.GetKeyBytes().Length - 1
+                    If LicenceObj.Activation.GetKeyBytes()(counterf) <> LogObj.Activation.GetKeyBytes()(counterf) Then
                         ResultCompareID = False
                     End If
                 Next
-                If LogObj.Activation.GetIdBytes().Length < 32 Then
+                If LogObj.Activation.GetKeyBytes().Length < 32 Then
                     ResultCompareID = False
                 End If
                 If ResultCompareID = False Then
@@ -267,7 +267,7 @@ Partial Friend Class FileLicenseProvider
                     Continue For
                 End If
                 If LogObj.IsBlocked = True Then
-                    _defaultSubKey = App.Caching.HardwareIdentifier.FieldLabels.GetPrimaryKey()
+                    _defaultSubKey = App.Caching.HardwareIdentifier.FieldLabels.GetBaseKey()
                     _hostName = App.Caching.HardwareIdentifier.FieldLabels.GenerateStandardKey(LogObj.CheckRegistry, LogObj.AllowOffline, LogObj.CheckClock, LogObj.IsActivated)
                     _hostAddress = App.Caching.HardwareIdentifier.FieldLabels.GenerateAlternateKey(LogObj.CheckRegistry, LogObj.AllowOffline, LogObj.CheckClock, LogObj.IsActivated)
                     _hostDomain = App.Caching.HardwareIdentifier.FieldLabels.GenerateExtendedKey(LogObj.CheckRegistry, LogObj.AllowOffline, LogObj.CheckClock, LogObj.IsActivated)

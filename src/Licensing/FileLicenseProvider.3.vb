@@ -17,10 +17,11 @@ Partial Class FileLicenseProvider
     ''' </summary>
     Shared _issueDate As DateTime = System.DateTime.Now, _expiryDate As DateTime = System.DateTime.Now
     ''' <summary>
-    ''' This field is per instance, unlike the shared state around it. It starts as an empty
-    ''' settings object, so the first accepted license clears that object before replacing it.
+    ''' This field is per instance, unlike the shared state around it. It starts as Nothing, since
+    ''' an empty settings object reads the hidden string table, and where that fails the provider
+    ''' could not be created at all.
     ''' </summary>
-    Dim _activeLicense As New HardwareIdentifier.CacheSettings()
+    Dim _activeLicense As HardwareIdentifier.CacheSettings
     Shared _isTrial As Boolean = False, _isLoaded As Boolean = False, _isBlocked As Boolean = False
     Shared _licenseData As New Object, _cacheLock As New Object
 
@@ -149,9 +150,9 @@ Partial Class FileLicenseProvider
                                 Return False
                             End If
                             For entryIndex As Integer = 0 To currentProfile.GetEntries().Count - 1
-                                Dim currentEntry = currentProfile.GetEntries().GetEntry(entryIndex)
-                                Dim storedEntry = candidate.Document.GetEntries().GetEntry(entryIndex)
-                                If currentEntry.GetFieldCount() <> storedEntry.GetFieldCount() Then
+                                Dim currentEntry = currentProfile.GetEntries().GetItem(entryIndex)
+                                Dim storedEntry = candidate.Document.GetEntries().GetItem(entryIndex)
+                                If currentEntry.GetValueCount() <> storedEntry.GetValueCount() Then
                                     candidate.ClearPages()
                                     Return False
                                 End If
@@ -159,11 +160,11 @@ Partial Class FileLicenseProvider
                                     candidate.ClearPages()
                                     Return False
                                 End If
-                                For fieldIndex As Integer = 0 To currentEntry.GetFieldCount() - 1
+                                For fieldIndex As Integer = 0 To currentEntry.GetValueCount() - 1
                                     ' A field that is Nothing on either side is skipped, so a
                                     ' missing value never causes a rejection. Only two present
                                     ' values that differ after trimming do.
-                                    If currentEntry.GetField(fieldIndex).GetValue() IsNot Nothing AndAlso storedEntry.GetField(fieldIndex).GetValue() IsNot Nothing AndAlso currentEntry.GetField(fieldIndex).GetValue().Trim.ToString <> storedEntry.GetField(fieldIndex).GetValue().Trim.ToString Then
+                                    If currentEntry.GetValue(fieldIndex).GetText() IsNot Nothing AndAlso storedEntry.GetValue(fieldIndex).GetText() IsNot Nothing AndAlso currentEntry.GetValue(fieldIndex).GetText().Trim.ToString <> storedEntry.GetValue(fieldIndex).GetText().Trim.ToString Then
                                         candidate.ClearPages()
                                         Return False
                                     End If
@@ -283,9 +284,9 @@ Partial Class FileLicenseProvider
                             Return False
                         End If
                         For entryIndex As Integer = 0 To currentProfile.GetEntries().Count - 1
-                            Dim currentEntry = currentProfile.GetEntries().GetEntry(entryIndex)
-                            Dim storedEntry = candidate.Document.GetEntries().GetEntry(entryIndex)
-                            If currentEntry.GetFieldCount() <> storedEntry.GetFieldCount() Then
+                            Dim currentEntry = currentProfile.GetEntries().GetItem(entryIndex)
+                            Dim storedEntry = candidate.Document.GetEntries().GetItem(entryIndex)
+                            If currentEntry.GetValueCount() <> storedEntry.GetValueCount() Then
                                 candidate.ClearPages()
                                 Return False
                             End If
@@ -293,8 +294,8 @@ Partial Class FileLicenseProvider
                                 candidate.ClearPages()
                                 Return False
                             End If
-                            For fieldIndex As Integer = 0 To currentEntry.GetFieldCount() - 1
-                                If currentEntry.GetField(fieldIndex).GetValue() IsNot Nothing AndAlso storedEntry.GetField(fieldIndex).GetValue() IsNot Nothing AndAlso currentEntry.GetField(fieldIndex).GetValue().Trim.ToString <> storedEntry.GetField(fieldIndex).GetValue().Trim.ToString Then
+                            For fieldIndex As Integer = 0 To currentEntry.GetValueCount() - 1
+                                If currentEntry.GetValue(fieldIndex).GetText() IsNot Nothing AndAlso storedEntry.GetValue(fieldIndex).GetText() IsNot Nothing AndAlso currentEntry.GetValue(fieldIndex).GetText().Trim.ToString <> storedEntry.GetValue(fieldIndex).GetText().Trim.ToString Then
                                     candidate.ClearPages()
                                     Return False
                                 End If

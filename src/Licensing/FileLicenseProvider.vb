@@ -15,22 +15,6 @@ Partial Friend Class FileLicenseProvider
     Private _expiryCheckTimer As System.Threading.Timer
     Private _licenseType As Type
     Private Shared _leftDays As Integer
-    Private Shared _majorVersion As Integer
-    Private Shared _buildNumber As Integer
-    Private Shared _operationCounter As Integer
-    Private Shared _hostName As String
-    Private Shared _hostAddress As String
-    Private Shared _hostDomain As String
-    Private Shared _hostUser As String
-    Private Shared _hostProduct As String
-    Private Shared _companyName As String
-    Private Shared _licenseSignature As String
-    Private Shared _displayName As String
-    Private Shared _failureCount As Integer
-    Private Shared _payloadText As String
-    Private Shared _expiryDate As Date
-    Private Shared _isLoaded As Boolean
-    Private Shared _isBlocked As Boolean
     Private Shared _cachedState As ProbeState
 
     Friend Declare Auto Function TerminateProcess Lib "Kernel32.dll" (ByVal processHandle As IntPtr, ByVal exitCode As Integer) As Boolean

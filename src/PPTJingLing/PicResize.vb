@@ -33,10 +33,10 @@ Public Class PicResize
             .AllowMultiSelect = False
             .Title = "选择保存文件夹"
             If .Show Then
-                wholePath = .SelectedItems(0)
-                ' A trailing backslash lets names be appended and matches the folder form compared
+                wholePath = .SelectedItems(1)
+                ' A trailing separator lets names be appended and matches the folder form compared
                 ' below.
-                wholePath &= IIf(Strings.Right(wholePath, 1) = "\", "", "\")
+                wholePath &= IIf(Strings.Right(wholePath, 1) = IO.Path.DirectorySeparatorChar, "", IO.Path.DirectorySeparatorChar)
                 ' Copies keep their source names, so the first file's folder (path minus Dir's
                 ' name) is refused.
                 If (wholePath = Strings.Left(pptsPath(1).ToString, Len(pptsPath(1).ToString) - Len(Dir(pptsPath(1).ToString)))) Then

@@ -9,7 +9,15 @@ Namespace PPTJingLing
 ''' </summary>
 Public Class Ribbon1
 
-    Private Sub Ribbon1_Load(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonUIEventArgs)
+    Private components As System.ComponentModel.IContainer
+
+    ''' <summary>The ribbon is built with the factory the add-in's host handed over at start-up.</summary>
+    Public Sub New()
+        MyBase.New(Globals.Factory.GetRibbonFactory())
+        InitializeComponent()
+    End Sub
+
+    Private Sub Ribbon1_Load(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonUIEventArgs) Handles MyBase.Load
         ' InStr returns 0 when the host path lacks "WPS", so only a WPS host gets these
         ' replacement icons.
         If InStr(PowerPointHost.PptApp.Path, "WPS") > 0 Then
@@ -189,6 +197,29 @@ Public Class Ribbon1
 
         ' This message runs whether or not the dialog was confirmed.
         MsgBox("图片已经全部插入到PPT中", MsgBoxStyle.Information, "抱歉")
+    End Sub
+
+    ''' <summary>
+    ''' Saves slides of the active presentation as PNG pictures, one per slide named by its number,
+    ''' into the folder chosen: every slide, or only the current one. A cancelled picker saves nothing.
+    ''' </summary>
+    Friend Sub 保存图片(ByVal 全部 As Boolean)
+        Dim folder As String
+        With PowerPointHost.PptApp.FileDialog(Microsoft.Office.Core.MsoFileDialogType.msoFileDialogFolderPicker)
+            .Title = "选择保存图片的文件夹"
+            If .Show <> -1 Then Exit Sub
+            folder = .SelectedItems(1)
+        End With
+        folder &= IIf(Strings.Right(folder, 1) = IO.Path.DirectorySeparatorChar, "", IO.Path.DirectorySeparatorChar)
+        If 全部 Then
+            For Each sld As Microsoft.Office.Interop.PowerPoint.Slide In PowerPointHost.PptApp.ActivePresentation.Slides
+                sld.Export(folder & sld.SlideIndex & ".png", "PNG")
+            Next
+        Else
+            With PowerPointHost.PptApp.ActiveWindow.View.Slide
+                .Export(folder & .SlideIndex & ".png", "PNG")
+            End With
+        End If
     End Sub
 End Class
 

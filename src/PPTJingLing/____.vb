@@ -19,7 +19,7 @@ Public Class 合并文档
                 Exit Sub
             Else
                 For i As Integer = 0 To .SelectedItems.Count - 1
-                    Dim p1 As Microsoft.Office.Interop.PowerPoint.Presentation = Globals2.PowerPointHost.Application.Presentations.Open(.SelectedItems(i).ToString(), MsoTriState.msoFalse, MsoTriState.msoFalse, MsoTriState.msoTrue)
+                    Dim p1 As Microsoft.Office.Interop.PowerPoint.Presentation = Globals2.PowerPointHost.Application.Presentations.Open(.SelectedItems(i + 1).ToString(), MsoTriState.msoFalse, MsoTriState.msoFalse, MsoTriState.msoTrue)
                     If RadioButton1.Checked Then
                         p1.Slides.Range().Copy()
                         ' Created once, on the first file; every later file pastes into it.

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class HardwareIdentifier
                 Else
                     boardEntry.SetValue("Product", "", "")
                 End If
-                profile.GetEntries().AddEntry(boardEntry)
+                profile.GetEntries().Add(boardEntry)
                 ' Only the first board instance is used.
                 Exit For
             Next
@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class HardwareIdentifier
                 Else
                     biosEntry.SetValue("SerialNumber", "", "")
                 End If
-                profile.GetEntries().AddEntry(biosEntry)
+                profile.GetEntries().Add(biosEntry)
                 Exit For
             Next
         Catch
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class HardwareIdentifier
             Else
                 diskEntry.SetValue("Model", "", "")
             End If
-            profile.GetEntries().AddEntry(diskEntry)
+            profile.GetEntries().Add(diskEntry)
         Catch
             ' Reached only when the Win32_PhysicalMedia path throws outside its inner Try blocks,
             ' for example when the query itself fails.
@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class HardwareIdentifier
                     Else
                         driveEntry.SetValue("Model", "", "")
                     End If
-                    profile.GetEntries().AddEntry(driveEntry)
+                    profile.GetEntries().Add(driveEntry)
                     Exit For
                 Next
             Catch

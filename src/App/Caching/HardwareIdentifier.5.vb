@@ -33,35 +33,35 @@ Namespace App.Caching
                 For i = 0 To Activation.GetBytes().Length - 1
                     activationHex = activationHex & Activation.GetBytes()(i).ToString(GetString(15124))
                 Next
-                entry.AddField(GetString(23066), activationHex, "")
+                entry.SetValue(GetString(23066), activationHex, "")
 
-                entry.AddField(GetString(24234), IsLocked2.ToString(), "")
-                entry.AddField(GetString(24276), IssueDate.Year.ToString(GetString(15132)) + IssueDate.Month.ToString(GetString(15140)) + IssueDate.Day.ToString(GetString(15140)), "")
+                entry.SetValue(GetString(24234), IsLocked2.ToString(), "")
+                entry.SetValue(GetString(24276), IssueDate.Year.ToString(GetString(15132)) + IssueDate.Month.ToString(GetString(15140)) + IssueDate.Day.ToString(GetString(15140)), "")
 
-                entry.AddField(GetString(25288), IsBlocked.ToString(), "")
-                entry.AddField(GetString(24078), IsActivated.ToString(), "")
+                entry.SetValue(GetString(25288), IsBlocked.ToString(), "")
+                entry.SetValue(GetString(24078), IsActivated.ToString(), "")
 
 
-                entry.AddField(GetString(24116), AllowOffline.ToString(), "")
+                entry.SetValue(GetString(24116), AllowOffline.ToString(), "")
 
-                entry.AddField(GetString(24154), CheckClock.ToString(), "")
-                entry.AddField(GetString(24196), CheckRegistry.ToString(), "")
-                entry.AddField(GetString(25338), IsHit.ToString(), "")
-                entry.AddField(GetString(25392), Eviction.ToString, "")
-                entry.AddField(GetString(25442), Level.ToString, "")
-                entry.AddField(GetString(25074), IsDefault.ToString(), "")
+                entry.SetValue(GetString(24154), CheckClock.ToString(), "")
+                entry.SetValue(GetString(24196), CheckRegistry.ToString(), "")
+                entry.SetValue(GetString(25338), IsHit.ToString(), "")
+                entry.SetValue(GetString(25392), Eviction.ToString, "")
+                entry.SetValue(GetString(25442), Level.ToString, "")
+                entry.SetValue(GetString(25074), IsDefault.ToString(), "")
 
 
                 ' Digest is overwritten on every call with a fresh ActivationState's bytes, so any
                 ' value set beforehand is never written.
                 Digest = New ActivationState().GetBytes()
-                entry.AddField(GetString(26272), Convert.ToBase64String(Digest), "")
+                entry.SetValue(GetString(26272), Convert.ToBase64String(Digest), "")
 
 
-                entry.AddField(GetString(25136), IsSealed.ToString(), "")
-                entry.AddField(GetString(25208), HasIcon.ToString(), "")
-                entry.AddField(GetString(24764), FormatVersion.ToString(), "")
-                entry.AddField(GetString(24812), GracePeriod.ToString(), "")
+                entry.SetValue(GetString(25136), IsSealed.ToString(), "")
+                entry.SetValue(GetString(25208), HasIcon.ToString(), "")
+                entry.SetValue(GetString(24764), FormatVersion.ToString(), "")
+                entry.SetValue(GetString(24812), GracePeriod.ToString(), "")
 
 
                 Dim m As New MemoryStream()
@@ -81,9 +81,9 @@ Namespace App.Caching
 
                 streamWriter.Close()
                 m.Close()
-                entry.AddField(GetString(26320), documentHex, "")
+                entry.SetValue(GetString(26320), documentHex, "")
 
-                entry.AddField(GetString(26192), Notes, "")
+                entry.SetValue(GetString(26192), Notes, "")
 
 
                 Dim buf As String = ""
@@ -103,7 +103,7 @@ Namespace App.Caching
                 ' This replacement covers the whole joined text, including the separators added in
                 ' the loop.
                 buf = buf.Replace(GetString(6840), GetString(23268))
-                entry.AddField(GetString(23274), buf, "")
+                entry.SetValue(GetString(23274), buf, "")
 
 
                 tree.GetEntries().Add(entry)
@@ -200,8 +200,8 @@ Namespace App.Caching
 
                 Dim entry As New HardwareEntry(GetString(26360))
 
-                entry.AddField(GetString(26408), Convert.ToBase64String(data), "")
-                entry.AddField(GetString(26438), Convert.ToBase64String(Buffer), "")
+                entry.SetValue(GetString(26408), Convert.ToBase64String(data), "")
+                entry.SetValue(GetString(26438), Convert.ToBase64String(Buffer), "")
 
                 go1.GetEntries().Add(entry)
 

@@ -501,7 +501,7 @@ Namespace App.Caching
 
             Dim memS As New System.IO.MemoryStream
             Dim sWriter As New System.IO.StreamWriter(memS)
-            profile.WriteTo(sWriter)
+            profile.Write(sWriter)
             Return memS.ToArray
         End Function
 

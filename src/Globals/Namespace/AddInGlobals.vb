@@ -6,6 +6,10 @@ Partial Friend NotInheritable Class AddInGlobals
 
     Private Shared _factory As Global.Microsoft.Office.Tools.Factory
 
+    Private Shared _thisAddIn As Global.PPTJingLing.ThisAddIn
+
+    Private Shared _ribbonCollection As Global.OfficeRibbonUi.PresentationRibbonCollection
+
     Private Sub New()
     End Sub
 
