@@ -171,7 +171,7 @@ Partial Friend Module PowerPointHost
         For Each 行 As String In Split(Replace(Replace(文字, vbCrLf, vbLf), vbCr, vbLf), vbLf)
             ' Tabs and full-width spaces count as spaces: a run becomes one space, and the indent
             ' at the start and spaces at the end go.
-            行 = Trim(Text.RegularExpressions.Regex.Replace(行, "[ \t\u3000]+", " "))
+            行 = Trim(System.Text.RegularExpressions.Regex.Replace(行, "[ \t\u3000]+", " "))
             If 行 = "" Then
                 If 段落 <> "" Then 段落们.Add(段落)
                 段落 = ""
