@@ -42,6 +42,7 @@ Namespace SAPI
                 ' Into a file the speech is written whole before Speak returns.
                 Using p As Process = StartEspeak(Text, True)
                     p.StandardOutput.BaseStream.CopyTo(file.Stream)
+                    p.StandardError.ReadToEnd()
                     p.WaitForExit()
                 End Using
                 Return 1
@@ -59,6 +60,7 @@ Namespace SAPI
             Return 1
         End Function
 
+        ''' <summary>The worker: speaks the queued texts one after another until the queue is empty.</summary>
         Private Sub SpeakQueue()
             Do
                 Dim p As Process
@@ -70,6 +72,8 @@ Namespace SAPI
                     p = StartEspeak(_queue.Dequeue(), False)
                     _running = p
                 End SyncLock
+                ' Ends when espeak-ng has spoken, failed for want of a sound device, or was killed.
+                p.StandardError.ReadToEnd()
                 p.WaitForExit()
                 SyncLock _lock
                     _running = Nothing
@@ -85,22 +89,16 @@ Namespace SAPI
             End SyncLock
         End Sub
 
-        ''' <summary>espeak-ng speaking the text aloud, or with toStdout as a WAV on its output.</summary>
+        ''' <summary>
+        ''' espeak-ng given the text on its input: speaking aloud, or with toStdout writing a WAV on its
+        ''' output. What it says on its error output (a missing sound device) is for the caller to drop.
+        ''' </summary>
         Private Shared Function StartEspeak(ByVal text As String, ByVal toStdout As Boolean) As Process
             Dim info As New ProcessStartInfo("espeak-ng", "-v cmn" & If(toStdout, " --stdout", "")) With {
-                .UseShellExecute = False, .CreateNoWindow = True,
-                .RedirectStandardInput = True, .RedirectStandardOutput = True, .RedirectStandardError = True}
+                .UseShellExecute = False, .CreateNoWindow = True, .RedirectStandardInput = True,
+                .RedirectStandardOutput = toStdout, .RedirectStandardError = True}
             Dim p As Process = Process.Start(info)
-            ' What espeak-ng says about a missing sound device is of no use here.
-            AddHandler p.ErrorDataReceived, Sub(s, e)
-                                               End Sub
-            p.BeginErrorReadLine()
-            If Not toStdout Then
-                AddHandler p.OutputDataReceived, Sub(s, e)
-                                                    End Sub
-                p.BeginOutputReadLine()
-            End If
-            Dim bytes As Byte() = New Text.UTF8Encoding(False).GetBytes(text)
+            Dim bytes As Byte() = New System.Text.UTF8Encoding(False).GetBytes(text)
             p.StandardInput.BaseStream.Write(bytes, 0, bytes.Length)
             p.StandardInput.Close()
             Return p
@@ -113,7 +111,7 @@ Namespace SAPI
 
         Friend Stream As FileStream
 
-        ''' <summary>Opens the file; SSFMCreateForWrite (3) makes it anew, other modes open it as it is.</summary>
+        ''' <summary>Opens the file: SSFMCreateForWrite (3) makes it anew, other modes open it as it is.</summary>
         Public Sub Open(ByVal FileName As String, Optional ByVal FileMode As Integer = 0, Optional ByVal DoEvents As Boolean = False)
             Stream = New FileStream(FileName, If(FileMode = SSFMCreateForWrite, IO.FileMode.Create, IO.FileMode.Open))
         End Sub

@@ -259,7 +259,7 @@ Partial Class Ribbon1
         '
         'Button12
         '
-        Me.Button12.Label = "图片配音"
+        Me.Button12.Label = "下一段"
         Me.Button12.Name = "Button12"
         Me.Button12.SuperTip = "将文字按照段落拆分.朗读时朗读至该段落，朗读结束自动停止。"
         '
