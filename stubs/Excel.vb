@@ -51,53 +51,32 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Workbooks
-        Implements IEnumerable(Of Workbook)
+        Inherits OfficeCollection(Of Workbook)
 
         Private ReadOnly _app As Application
-        Private ReadOnly _items As New List(Of Workbook)
 
         Friend Sub New(ByVal app As Application)
             _app = app
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Workbook
-            Get
-                Return _items(Index - 1)
-            End Get
-        End Property
-
         ''' <summary>A new workbook with one empty sheet.</summary>
         Public Function Add(Optional ByVal Template As Object = Nothing) As Workbook
             Dim wb As New Workbook(_app)
             wb.Worksheets.Add()
-            _items.Add(wb)
+            Items.Add(wb)
             Return wb
         End Function
 
         Public Function Open(ByVal Filename As String) As Workbook
             Dim wb As New Workbook(_app)
             wb.Load(Path.GetFullPath(Filename))
-            _items.Add(wb)
+            Items.Add(wb)
             Return wb
         End Function
 
         Friend Sub Remove(ByVal wb As Workbook)
-            _items.Remove(wb)
+            Items.Remove(wb)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator(Of Workbook) Implements IEnumerable(Of Workbook).GetEnumerator
-            Return _items.ToList().GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return GetEnumerator()
-        End Function
     End Class
 
     Public Class Window
@@ -177,40 +156,24 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Worksheets
-        Implements IEnumerable(Of Worksheet)
+        Inherits OfficeCollection(Of Worksheet)
 
         Private ReadOnly _book As Workbook
-        Private ReadOnly _items As New List(Of Worksheet)
 
         Friend Sub New(ByVal book As Workbook)
             _book = book
         End Sub
 
-        Public ReadOnly Property Count As Integer
+        Default Public Overloads ReadOnly Property Item(ByVal Index As String) As Worksheet
             Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Worksheet
-            Get
-                If TypeOf Index Is String Then Return _items.First(Function(w) w.Name = CStr(Index))
-                Return _items(CInt(Index) - 1)
+                Return Items.First(Function(w) w.Name = Index)
             End Get
         End Property
 
         Public Function Add() As Worksheet
-            Dim ws As New Worksheet(_book) With {.Name = "Sheet" & (_items.Count + 1)}
-            _items.Add(ws)
+            Dim ws As New Worksheet(_book) With {.Name = "Sheet" & (Items.Count + 1)}
+            Items.Add(ws)
             Return ws
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator(Of Worksheet) Implements IEnumerable(Of Worksheet).GetEnumerator
-            Return _items.ToList().GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return GetEnumerator()
         End Function
     End Class
 

@@ -8,41 +8,31 @@ Imports Microsoft.Office.Core
 Namespace Microsoft.Office.Interop.PowerPoint
 
     Public Class Shapes
-        Implements IEnumerable
+        Inherits OfficeCollection(Of Shape)
 
         Private ReadOnly _slide As Slide
-        Private ReadOnly _items As New List(Of Shape)
 
         Friend Sub New(ByVal slide As Slide)
             _slide = slide
         End Sub
 
-        Public ReadOnly Property Count As Integer
+        ''' <summary>A shape by its name.</summary>
+        Default Public Overloads ReadOnly Property Item(ByVal Index As String) As Shape
             Get
-                Return _items.Count
-            End Get
-        End Property
-
-        ''' <summary>A shape by its number (from 1) or by its name.</summary>
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Shape
-            Get
-                If TypeOf Index Is String Then
-                    For Each sh As Shape In _items
-                        If sh.Name = CStr(Index) Then Return sh
-                    Next
-                    Throw New ArgumentException("No shape is named " & CStr(Index) & ".")
-                End If
-                Return _items(CInt(Index) - 1)
+                For Each sh As Shape In Items
+                    If sh.Name = Index Then Return sh
+                Next
+                Throw New ArgumentException("No shape is named " & Index & ".")
             End Get
         End Property
 
         Friend Function Append(ByVal sh As Shape) As Shape
-            _items.Add(sh)
+            Items.Add(sh)
             Return sh
         End Function
 
         Friend Sub Remove(ByVal sh As Shape)
-            _items.Remove(sh)
+            Items.Remove(sh)
         End Sub
 
         Private Function NewShape(ByVal type As MsoShapeType, ByVal baseName As String, ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single) As Shape
@@ -90,36 +80,14 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Next
             Return New ShapeRange(pasted)
         End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.ToList().GetEnumerator()
-        End Function
     End Class
 
     Public Class ShapeRange
-        Implements IEnumerable
-
-        Private ReadOnly _items As List(Of Shape)
+        Inherits OfficeCollection(Of Shape)
 
         Friend Sub New(ByVal items As IEnumerable(Of Shape))
-            _items = items.ToList()
+            Me.Items.AddRange(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Shape
-            Get
-                Return _items(Index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
     End Class
 
     Public Class TextRange

@@ -64,26 +64,13 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Presentations
-        Implements IEnumerable
+        Inherits OfficeCollection(Of Presentation)
 
         Private ReadOnly _app As Application
-        Private ReadOnly _items As New List(Of Presentation)
 
         Friend Sub New(ByVal app As Application)
             _app = app
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Presentation
-            Get
-                Return _items(Index - 1)
-            End Get
-        End Property
 
         Public Function Add(Optional ByVal WithWindow As MsoTriState = MsoTriState.msoTrue) As Presentation
             Return Adopt(New Presentation(_app), WithWindow)
@@ -98,27 +85,23 @@ Namespace Microsoft.Office.Interop.PowerPoint
         End Function
 
         Private Function Adopt(ByVal p As Presentation, ByVal withWindow As MsoTriState) As Presentation
-            _items.Add(p)
+            Items.Add(p)
             If withWindow <> MsoTriState.msoFalse Then p.Windows.Open().Activate()
             Return p
         End Function
 
         Friend Sub Remove(ByVal p As Presentation)
-            _items.Remove(p)
+            Items.Remove(p)
             If _app.ActiveWindow IsNot Nothing AndAlso _app.ActiveWindow.Presentation Is p Then
                 _app.ActiveWindow = Nothing
-                For i As Integer = _items.Count - 1 To 0 Step -1
-                    If _items(i).Windows.Count > 0 Then
-                        _app.ActiveWindow = _items(i).Windows(1)
+                For i As Integer = Items.Count - 1 To 0 Step -1
+                    If Items(i).Windows.Count > 0 Then
+                        _app.ActiveWindow = Items(i).Windows(1)
                         Exit For
                     End If
                 Next
             End If
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
     End Class
 
     Public Class PageSetup
@@ -193,40 +176,23 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class DocumentWindows
-        Implements IEnumerable
+        Inherits OfficeCollection(Of DocumentWindow)
 
         Private ReadOnly _presentation As Presentation
-        Private ReadOnly _items As New List(Of DocumentWindow)
 
         Friend Sub New(ByVal p As Presentation)
             _presentation = p
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As DocumentWindow
-            Get
-                Return _items(Index - 1)
-            End Get
-        End Property
-
         Friend Function Open() As DocumentWindow
             Dim w As New DocumentWindow(_presentation)
-            _items.Add(w)
+            Items.Add(w)
             Return w
         End Function
 
         Friend Sub CloseAll()
-            _items.Clear()
+            Items.Clear()
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
     End Class
 
     Public Class View
@@ -311,29 +277,16 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Slides
-        Implements IEnumerable
+        Inherits OfficeCollection(Of Slide)
 
         Private ReadOnly _presentation As Presentation
-        Private ReadOnly _items As New List(Of Slide)
 
         Friend Sub New(ByVal p As Presentation)
             _presentation = p
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Slide
-            Get
-                Return _items(Index - 1)
-            End Get
-        End Property
-
         Friend Function IndexOf(ByVal s As Slide) As Integer
-            Return _items.IndexOf(s) + 1
+            Return Items.IndexOf(s) + 1
         End Function
 
         ''' <summary>A new slide at Index, with the placeholders its layout holds.</summary>
@@ -355,18 +308,18 @@ Namespace Microsoft.Office.Interop.PowerPoint
         End Function
 
         Friend Sub Insert(ByVal index As Integer, ByVal s As Slide)
-            _items.Insert(Math.Max(0, Math.Min(index - 1, _items.Count)), s)
+            Items.Insert(Math.Max(0, Math.Min(index - 1, Items.Count)), s)
         End Sub
 
         Friend Sub Remove(ByVal s As Slide)
-            _items.Remove(s)
+            Items.Remove(s)
         End Sub
 
         ''' <summary>All slides, or those whose numbers Index gives (one number or an array).</summary>
         Public Function Range(Optional ByVal Index As Object = Nothing) As SlideRange
             Dim picked As New List(Of Slide)
             If Index Is Nothing Then
-                picked.AddRange(_items)
+                picked.AddRange(Items)
             ElseIf TypeOf Index Is Array Then
                 For Each i As Object In DirectCast(Index, Array)
                     picked.Add(Item(CInt(i)))
@@ -381,7 +334,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Function Paste(Optional ByVal Index As Integer = -1) As SlideRange
             Dim copied As List(Of Slide) = TryCast(OfficeClipboard.Content, List(Of Slide))
             If copied Is Nothing Then Throw New InvalidOperationException("The clipboard holds no slides.")
-            Dim at As Integer = If(Index < 0, _items.Count + 1, Index)
+            Dim at As Integer = If(Index < 0, Items.Count + 1, Index)
             Dim pasted As New List(Of Slide)
             For Each s As Slide In copied
                 Dim copy As Slide = s.CloneInto(_presentation)
@@ -391,40 +344,18 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Next
             Return New SlideRange(pasted)
         End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.ToList().GetEnumerator()
-        End Function
     End Class
 
     Public Class SlideRange
-        Implements IEnumerable
-
-        Private ReadOnly _items As List(Of Slide)
+        Inherits OfficeCollection(Of Slide)
 
         Friend Sub New(ByVal items As List(Of Slide))
-            _items = items
+            Me.Items.AddRange(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Slide
-            Get
-                Return _items(Index - 1)
-            End Get
-        End Property
 
         Public Sub Copy()
-            OfficeClipboard.Content = _items.Select(Function(s) s.CloneInto(Nothing)).ToList()
+            OfficeClipboard.Content = Items.Select(Function(s) s.CloneInto(Nothing)).ToList()
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
     End Class
 
     Public Class Slide

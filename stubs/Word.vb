@@ -40,51 +40,30 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Documents
-        Implements IEnumerable(Of Document)
+        Inherits OfficeCollection(Of Document)
 
         Private ReadOnly _app As Application
-        Private ReadOnly _items As New List(Of Document)
 
         Friend Sub New(ByVal app As Application)
             _app = app
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Document
-            Get
-                Return _items(Index - 1)
-            End Get
-        End Property
-
         Public Function Add(Optional ByVal Template As Object = Nothing) As Document
             Dim d As New Document(_app)
-            _items.Add(d)
+            Items.Add(d)
             Return d
         End Function
 
         Public Function Open(ByVal FileName As Object, Optional ByVal ConfirmConversions As Object = Nothing, Optional ByVal [ReadOnly] As Object = Nothing) As Document
             Dim d As New Document(_app)
             d.Load(Path.GetFullPath(CStr(FileName)))
-            _items.Add(d)
+            Items.Add(d)
             Return d
         End Function
 
         Friend Sub Remove(ByVal d As Document)
-            _items.Remove(d)
+            Items.Remove(d)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator(Of Document) Implements IEnumerable(Of Document).GetEnumerator
-            Return _items.ToList().GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return GetEnumerator()
-        End Function
     End Class
 
     Public Class Font
@@ -125,7 +104,7 @@ Namespace Microsoft.Office.Interop.Word
             Get
                 If _cell IsNot Nothing Then Return _cell.Value & vbCr & Chr(7)
                 If _paragraph IsNot Nothing Then Return _paragraph.Text & vbCr
-                Return String.Concat(_doc.ParagraphList.Select(Function(p) p.Text & vbCr))
+                Return String.Concat(_doc.Paragraphs.Items.Select(Function(p) p.Text & vbCr))
             End Get
             Set(ByVal value As String)
                 If _cell IsNot Nothing Then
@@ -133,7 +112,7 @@ Namespace Microsoft.Office.Interop.Word
                 ElseIf _paragraph IsNot Nothing Then
                     _paragraph.Text = value.TrimEnd(ControlChars.Cr)
                 Else
-                    _doc.ParagraphList.Clear()
+                    _doc.Paragraphs.Items.Clear()
                     InsertAfter(value)
                 End If
             End Set
@@ -141,14 +120,14 @@ Namespace Microsoft.Office.Interop.Word
 
         Public ReadOnly Property Font As Font
             Get
-                Return New Font(If(_paragraph Is Nothing, _doc.ParagraphList.ToList(), New List(Of Paragraph) From {_paragraph}))
+                Return New Font(If(_paragraph Is Nothing, _doc.Paragraphs.Items.ToList(), New List(Of Paragraph) From {_paragraph}))
             End Get
         End Property
 
         ''' <summary>Adds text at the end of the document; each paragraph mark in it starts a new paragraph.</summary>
         Public Sub InsertAfter(ByVal Text As String)
             Dim pieces As String() = Text.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr).Split(ControlChars.Cr)
-            Dim list As List(Of Paragraph) = _doc.ParagraphList
+            Dim list As List(Of Paragraph) = _doc.Paragraphs.Items
             For i As Integer = 0 To pieces.Length - 1
                 If i = 0 AndAlso list.Count > 0 AndAlso Not list(list.Count - 1).Closed Then
                     list(list.Count - 1).Text &= pieces(0)
@@ -160,8 +139,8 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
 
         Public Sub InsertParagraphAfter()
-            If _doc.ParagraphList.Count = 0 Then _doc.ParagraphList.Add(New Paragraph(_doc))
-            _doc.ParagraphList(_doc.ParagraphList.Count - 1).Closed = True
+            If _doc.Paragraphs.Items.Count = 0 Then _doc.Paragraphs.Items.Add(New Paragraph(_doc))
+            _doc.Paragraphs.Items(_doc.Paragraphs.Items.Count - 1).Closed = True
         End Sub
     End Class
 
@@ -184,7 +163,7 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Paragraphs
-        Implements IEnumerable
+        Inherits OfficeCollection(Of Paragraph)
 
         Private ReadOnly _doc As Document
 
@@ -192,26 +171,12 @@ Namespace Microsoft.Office.Interop.Word
             _doc = doc
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _doc.ParagraphList.Count
-            End Get
-        End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Paragraph
-            Get
-                Return _doc.ParagraphList(Index - 1)
-            End Get
-        End Property
 
         Public Function Add() As Paragraph
             Dim p As New Paragraph(_doc)
-            _doc.ParagraphList.Add(p)
+            Items.Add(p)
             Return p
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _doc.ParagraphList.ToList().GetEnumerator()
         End Function
     End Class
 
@@ -268,7 +233,7 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Tables
-        Implements IEnumerable
+        Inherits OfficeCollection(Of Table)
 
         Private ReadOnly _doc As Document
 
@@ -276,27 +241,13 @@ Namespace Microsoft.Office.Interop.Word
             _doc = doc
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _doc.TableList.Count
-            End Get
-        End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Table
-            Get
-                Return _doc.TableList(Index - 1)
-            End Get
-        End Property
 
         ''' <summary>A new empty table at the end of the document.</summary>
         Public Function Add(ByVal Range As Range, ByVal NumRows As Integer, ByVal NumColumns As Integer) As Table
             Dim t As New Table(_doc, NumRows, NumColumns)
-            _doc.TableList.Add(t)
+            Items.Add(t)
             Return t
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _doc.TableList.ToList().GetEnumerator()
         End Function
     End Class
 
@@ -304,8 +255,6 @@ Namespace Microsoft.Office.Interop.Word
         Private Const Header As String = "STAND-IN DOCUMENT 1"
         Private ReadOnly _app As Application
         Private _fullName As String = ""
-        Friend ReadOnly ParagraphList As New List(Of Paragraph)
-        Friend ReadOnly TableList As New List(Of Table)
         Public ReadOnly Property Paragraphs As Paragraphs
         Public ReadOnly Property Tables As Tables
 
@@ -339,10 +288,10 @@ Namespace Microsoft.Office.Interop.Word
         Public Sub Save()
             Dim sb As New StringBuilder()
             sb.AppendLine(Header)
-            For Each p As Paragraph In ParagraphList
+            For Each p As Paragraph In Paragraphs.Items
                 sb.AppendLine("P" & vbTab & Persistence.Encode(p.FontName) & vbTab & Persistence.Encode(p.Text))
             Next
-            For Each t As Table In TableList
+            For Each t As Table In Tables.Items
                 sb.Append("T" & vbTab & t.Rows.Count & vbTab & t.Columns.Count)
                 For Each c As Cell In t.Cells
                     sb.Append(vbTab & Persistence.Encode(c.Value))
@@ -356,7 +305,7 @@ Namespace Microsoft.Office.Interop.Word
             For Each line As String In Persistence.ReadBody(fileName, Header)
                 Dim f As String() = line.Split(ControlChars.Tab)
                 If f(0) = "P" Then
-                    ParagraphList.Add(New Paragraph(Me) With {.FontName = Persistence.Decode(f(1)), .Text = Persistence.Decode(f(2)), .Closed = True})
+                    Paragraphs.Items.Add(New Paragraph(Me) With {.FontName = Persistence.Decode(f(1)), .Text = Persistence.Decode(f(2)), .Closed = True})
                 ElseIf f(0) = "T" Then
                     Dim t As New Table(Me, CInt(f(1)), CInt(f(2)))
                     Dim i As Integer = 3
@@ -366,7 +315,7 @@ Namespace Microsoft.Office.Interop.Word
                             i += 1
                         Next
                     Next
-                    TableList.Add(t)
+                    Tables.Items.Add(t)
                 End If
             Next
             _fullName = fileName
