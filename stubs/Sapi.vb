@@ -39,12 +39,20 @@ Namespace SAPI
             Spoken.Add(Text)
             Dim file As SpFileStream = TryCast(AudioOutputStream, SpFileStream)
             If file IsNot Nothing Then
-                ' Into a file the speech is written whole before Speak returns.
-                Using p As Process = StartEspeak(Text, True)
-                    p.StandardOutput.BaseStream.CopyTo(file.Stream)
-                    p.StandardError.ReadToEnd()
-                    p.WaitForExit()
-                End Using
+                ' Into a file the speech is written whole before Speak returns. espeak-ng writes it
+                ' to a temporary WAV first, so that the header states the speech's true length.
+                Dim wav As String = Path.GetTempFileName()
+                Try
+                    Using p As Process = StartEspeak(Text, wav)
+                        p.StandardError.ReadToEnd()
+                        p.WaitForExit()
+                    End Using
+                    Using written As FileStream = IO.File.OpenRead(wav)
+                        written.CopyTo(file.Stream)
+                    End Using
+                Finally
+                    IO.File.Delete(wav)
+                End Try
                 Return 1
             End If
             Dim worker As Thread
@@ -69,7 +77,7 @@ Namespace SAPI
                         _worker = Nothing
                         Exit Do
                     End If
-                    p = StartEspeak(_queue.Dequeue(), False)
+                    p = StartEspeak(_queue.Dequeue(), Nothing)
                     _running = p
                 End SyncLock
                 ' Ends when espeak-ng has spoken, failed for want of a sound device, or was killed.
@@ -90,13 +98,13 @@ Namespace SAPI
         End Sub
 
         ''' <summary>
-        ''' espeak-ng given the text on its input: speaking aloud, or with toStdout writing a WAV on its
-        ''' output. What it says on its error output (a missing sound device) is for the caller to drop.
+        ''' espeak-ng given the text on its input: speaking aloud, or with wavFile writing a WAV there.
+        ''' What it says on its error output (a missing sound device) is for the caller to drop.
         ''' </summary>
-        Private Shared Function StartEspeak(ByVal text As String, ByVal toStdout As Boolean) As Process
-            Dim info As New ProcessStartInfo("espeak-ng", "-v cmn" & If(toStdout, " --stdout", "")) With {
+        Private Shared Function StartEspeak(ByVal text As String, ByVal wavFile As String) As Process
+            Dim info As New ProcessStartInfo("espeak-ng", "-v cmn" & If(wavFile Is Nothing, "", " -w " & Chr(34) & wavFile & Chr(34))) With {
                 .UseShellExecute = False, .CreateNoWindow = True, .RedirectStandardInput = True,
-                .RedirectStandardOutput = toStdout, .RedirectStandardError = True}
+                .RedirectStandardError = True}
             Dim p As Process = Process.Start(info)
             Dim bytes As Byte() = New System.Text.UTF8Encoding(False).GetBytes(text)
             p.StandardInput.BaseStream.Write(bytes, 0, bytes.Length)

@@ -99,6 +99,10 @@ Public Class SoundToolsTests
         Dim wav As Byte() = IO.File.ReadAllBytes(sound.MediaFile)
         Assert.Equal("RIFF", System.Text.Encoding.ASCII.GetString(wav, 0, 4))
         Assert.True(wav.Length > 10000)
+        ' The header states the true length: the RIFF size, and the data chunk's size after it.
+        Assert.Equal(wav.Length - 8, BitConverter.ToInt32(wav, 4))
+        Assert.Equal("data", System.Text.Encoding.ASCII.GetString(wav, 36, 4))
+        Assert.Equal(wav.Length - 44, BitConverter.ToInt32(wav, 40))
     End Sub
 
     <Fact>

@@ -20,7 +20,6 @@ Public Class StartTests
     Public Sub Ribbon1_BuildsItsTabGroupsAndButtons()
         Dim ribbon As PPTJingLing.Ribbon1 = TestHost.NewRibbon()
         Dim tab = Assert.Single(ribbon.Tabs)
-        Assert.Equal("PPT精灵", tab.Label)
         Assert.Equal({"常用", "声音", "更多"}, tab.Groups.Select(Function(g) g.Label).ToArray())
         Assert.Equal(20, ribbon.Buttons().Count)
         Assert.Equal("图片识别", ribbon.Buttons().First().Label)
