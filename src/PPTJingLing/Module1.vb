@@ -52,7 +52,7 @@ Module Module1
     If InStr(app.Path, "WPS") > 0 Then
       If MsgBox("您要插入文字水印还是图片水印?" & vbCr & "点是：文字水印" & vbCr & "点否：图片水印", vbYesNo, "确定生成水印的方式") = vbYes Then
         Dim Text1 As String = InputBox("请指定要显示为水印的字符，通常是姓名、公司名称或者试用版、机密等等字符", "请指定水印字符", "对,我就是水印")
-        If Text1 = "False" Then Exit Sub
+        If Text1 = "" Then Exit Sub
         ' Text over 18 characters is refused and nothing is changed.
         If Len(Text1) > 18 Then
           MsgBox("不宜大于18字", vbInformation)
@@ -88,13 +88,14 @@ Module Module1
       dl.Filters.Add("图片文件", "*.jpg;*.bmp;*.gif;*.png", 1)
       If dl.Show Then
         app.ActiveWindow.ViewType = 2
-        Dim zp As System.Drawing.Image = System.Drawing.Image.FromFile(dl.SelectedItems(0))
+        Dim zp As System.Drawing.Image = System.Drawing.Image.FromFile(dl.SelectedItems(1))
         Dim w As Double = zp.Width
         Dim h As Double = zp.Height
+        zp.Dispose()
         With app.ActivePresentation.SlideMaster
           .Shapes("水印").Delete()
           ' The picture is inserted at its pixel size, then resized and moved below.
-          .Shapes.AddPicture(dl.SelectedItems(0), 0, -1, 790, 400, w, h).Select()
+          .Shapes.AddPicture(dl.SelectedItems(1), 0, -1, 790, 400, w, h).Select()
           app.ActiveWindow.Selection.ShapeRange.Name = "水印"
           With app.ActiveWindow.Selection.ShapeRange
             .Width = 140
@@ -123,7 +124,7 @@ Module Module1
       If app.Version * 1 < 12 Then
         If MsgBox("您要插入文字水印还是图片水印?" & vbCr & "点是：文字水印" & vbCr & "点否：图片水印", vbYesNo, "确定生成水印的方式") = vbYes Then
           Dim Text1 As String = InputBox("请指定要显示为水印的字符，通常是姓名、公司名称或者试用版、机密等等字符", "请指定水印字符", "对,我就是水印")
-          If Text1 = "False" Then Exit Sub
+          If Text1 = "" Then Exit Sub
           If Len(Text1) > 18 Then
             MsgBox("不宜大于18字", vbInformation)
             Exit Sub
@@ -153,12 +154,13 @@ Module Module1
           dl.Filters.Add("图片文件", "*.jpg;*.bmp;*.gif;*.png", 1)
           If dl.Show Then
             app.ActiveWindow.ViewType = 2
-            Dim zp As System.Drawing.Image = System.Drawing.Image.FromFile(dl.SelectedItems(0))
+            Dim zp As System.Drawing.Image = System.Drawing.Image.FromFile(dl.SelectedItems(1))
             Dim w As Double = zp.Width
             Dim h As Double = zp.Height
+            zp.Dispose()
             With app.ActivePresentation.SlideMaster
               .Shapes("水印").Delete()
-              .Shapes.AddPicture(dl.SelectedItems(0), 0, -1, 790, 400, w, h).Select()
+              .Shapes.AddPicture(dl.SelectedItems(1), 0, -1, 790, 400, w, h).Select()
               app.ActiveWindow.Selection.ShapeRange.Name = "水印"
               With app.ActiveWindow.Selection.ShapeRange
                 .Width = 140
@@ -180,7 +182,7 @@ Module Module1
       Else
         If MsgBox("您要插入文字水印还是图片水印?" & vbCr & "点是：文字水印" & vbCr & "点否：图片水印", vbYesNo, "确定生成水印的方式") = vbYes Then
           Dim Text1 As String = InputBox("请指定要显示为水印的字符，通常是姓名、公司名称或者试用版、机密等等字符", "请指定水印字符", "对,我就是水印")
-          If Text1 = "False" Then Exit Sub
+          If Text1 = "" Then Exit Sub
           If Len(Text1) > 18 Then
             MsgBox("不宜大于18字", vbInformation)
             Exit Sub
@@ -216,16 +218,17 @@ Module Module1
           dl.Filters.Add("图片文件", "*.jpg;*.bmp;*.gif;*.png", 1)
           If dl.Show Then
             app.ActiveWindow.ViewType = 2
-            Dim zp As System.Drawing.Image = System.Drawing.Image.FromFile(dl.SelectedItems(0))
+            Dim zp As System.Drawing.Image = System.Drawing.Image.FromFile(dl.SelectedItems(1))
             Dim w As Double = zp.Width
             Dim h As Double = zp.Height
+            zp.Dispose()
             Dim bll As PowerPoint.CustomLayout
             For Each bll In app.ActivePresentation.SlideMaster.CustomLayouts
               If bll.Index = 2 Then
                 bll.Select()
                 With bll
                   .Shapes("水印").Delete()
-                  .Shapes.AddPicture(dl.SelectedItems(0), 0, -1, 790, 400, w, h).Select()
+                  .Shapes.AddPicture(dl.SelectedItems(1), 0, -1, 790, 400, w, h).Select()
                   app.ActiveWindow.Selection.ShapeRange.Name = "水印"
                   With app.ActiveWindow.Selection.ShapeRange
                     .Width = 140
@@ -321,9 +324,10 @@ Module Module1
     On Error Resume Next
     Dim ni As Object, docc As Word.Document, paragraph As Word.Paragraph, a As Integer, tu As Integer, cc As Integer, ff As String, T1 As String, T3 As String, TC As String, 表格3 As Boolean, 无表格 As Boolean
     ' A running Word instance is reused when there is one; otherwise GetObject fails and a new
-    ' instance is created. ni.Quit at the end closes Word in both cases.
+    ' instance is created. ni.Quit closes Word only when it was created here.
     ni = GetObject(, "word.Application")
-    If Err.Number <> 0 Then ni = CreateObject("word.Application")
+    Dim bCreated As Boolean = Err.Number <> 0
+    If bCreated Then ni = CreateObject("word.Application")
     ' These are the placeholder names of the default layouts. T1 and T3 are the cover's title and
     ' subtitle; ff and TC are the title and body on content slides.
     If app.Version < 12 Then
@@ -342,15 +346,19 @@ Module Module1
     p.AllowMultiSelect = False
     p.Filters.Add("word文件", "*.doc;*.docx", 1)
     If p.Show Then
-      docc = ni.Documents.Open(p.SelectedItems(0).ToString)
+      docc = ni.Documents.Open(p.SelectedItems(1).ToString)
       ' Styles are matched by their local names, so the document must use the Chinese built-in
       ' heading names.
       If docc.Paragraphs(1).Style.NameLocal <> "标题 1" Then
         MsgBox("请将Word文件排版完成再导入到PPT" & vbCr & vbCr & "页标题用【标题 1】" & vbCr & "正文小标题用【标题2】" & vbCr & "正文用【标题3】" & vbCr & "图片必须用【标题3】", vbInformation, "友情提示")
+        docc.Close(False)
+        If bCreated Then ni.Quit
         Exit Sub
       End If
       If docc.Paragraphs.Count < 4 Then
         MsgBox("WORD文档内容太少", vbInformation, "友情提示")
+        docc.Close(False)
+        If bCreated Then ni.Quit
         Exit Sub
       End If
       pptm = app.Presentations.Add(-1)
@@ -377,14 +385,14 @@ Module Module1
         MsgBox("请在WORD文挡中指定PPT的名字和作者信息，即首页的标题和副标题", vbInformation, "友情提示")
         docc.Saved = True
         docc.Close(False)
-        ni.Quit
+        If bCreated Then ni.Quit
         pptm.Close
         Exit Sub
       Else
         MsgBox("请在WORD文挡中指定PPT的名字和作者信息，即首页的标题和副标题", vbInformation, "友情提示")
         docc.Saved = True
         docc.Close(False)
-        ni.Quit
+        If bCreated Then ni.Quit
         pptm.Close
         Exit Sub
       End If
@@ -463,10 +471,10 @@ Module Module1
             ' Paragraphs(-1) is the whole body text; bullets are hidden on all of it.
             .Paragraphs(-1).ParagraphFormat.Bullet.Visible = 0
             If .Paragraphs(-1).Count > 1 Then
-              cc = app.ActiveWindow.Selection.ShapeRange.TextFrame.TextRange.Characters(-1).Count
+              cc = .Characters(-1).Count
               ' Selecting a zero-length range after the last character inserts at the end of the
               ' body.
-              app.ActiveWindow.Selection.ShapeRange.TextFrame.TextRange.Characters(cc + 1, 0).Select()
+              .Characters(cc + 1, 0).Select()
               With app.ActiveWindow.Selection.TextRange
                 ' The Word text keeps its Chr(13), which ends the paragraph in PowerPoint, so the
                 ' next heading starts a new one.
@@ -475,7 +483,7 @@ Module Module1
               End With
             Else
               app.ActiveWindow.Selection.SlideRange.Shapes(TC).TextFrame.TextRange.Text = app.ActiveWindow.Selection.SlideRange.Shapes(TC).TextFrame.TextRange.Text & paragraph.Range.Text
-              app.ActiveWindow.Selection.SlideRange.Shapes(TC).TextFrame.TextRange.Paragraphs(.Count - 1, 1).Font.Size = 32
+              app.ActiveWindow.Selection.SlideRange.Shapes(TC).TextFrame.TextRange.Paragraphs(app.ActiveWindow.Selection.SlideRange.Shapes(TC).TextFrame.TextRange.Paragraphs(-1).Count - 1, 1).Font.Size = 32
             End If
           End With
         ElseIf paragraph.Style.NameLocal = "标题 3" Then
@@ -498,11 +506,11 @@ Module Module1
       app.ActiveWindow.Selection.Unselect()
       docc.Saved = True
       docc.Close(False)
-      ni.Quit
+      If bCreated Then ni.Quit
       拆分文字过多的页面()
       app.ActivePresentation.Slides(1).Select()
     Else
-      ni.Quit
+      If bCreated Then ni.Quit
       Exit Sub
     End If
   End Sub
@@ -600,6 +608,8 @@ Module Module1
       End If
 arif:
       Err.Clear()
+      ' Leaves the handler, so the next slide's error is trapped too.
+      On Error GoTo -1
     Next
   End Sub
   Public Sub PicPPT()
@@ -623,10 +633,9 @@ arif:
     MkDir(tt)
     app.ActivePresentation.Export(tt, "png", app.ActivePresentation.PageSetup.SlideWidth, app.ActivePresentation.PageSetup.SlideHeight)
     Dim ppt As PowerPoint.Presentation = app.Presentations.Add(1)
-    Dim d As String = Dir(String.Concat(tt, "\*.png"))
     Dim cc As Integer
-    Do While d <> ""
-      d = String.Concat(tt, "\", d)
+    ' Shorter names first, then by name, so slide 10 follows slide 9 and not slide 1.
+    For Each d As String In IO.Directory.GetFiles(tt, "*.png").OrderBy(Function(f) Len(f)).ThenBy(Function(f) f)
       cc = cc + 1
       ' Each image becomes a slide on custom layout 7 of the new presentation, with the picture
       ' covering the whole slide. The file is deleted once it is inserted.
@@ -634,8 +643,7 @@ arif:
       slide.Shapes.AddPicture(d, 0, -1, 0, 0, ppt.PageSetup.SlideWidth, ppt.PageSetup.SlideHeight)
       slide = Nothing
       Kill(d)
-      d = Dir()
-    Loop
+    Next
   End Sub
   Public Sub bianhaos()
     If My.Computer.Keyboard.CtrlKeyDown Then
@@ -698,7 +706,7 @@ arif:
     ' Dialog type 4 picks a folder; type 3 elsewhere picks files.
     Dim dl As Microsoft.Office.Core.FileDialog = app.FileDialog(4), bg As String
     If dl.Show Then
-      bg = dl.SelectedItems(0)
+      bg = dl.SelectedItems(1)
     Else
       Exit Sub
     End If
@@ -802,7 +810,7 @@ arif:
     p.AllowMultiSelect = True
     p.Filters.Add("图片", "*.png;*.jpg;*.bmp;*.gif", 1)
     If p.Show Then
-      For d = 0 To p.SelectedItems.Count - 1
+      For d = 1 To p.SelectedItems.Count
         Dim format As System.Drawing.Imaging.ImageFormat
         ' The format follows the last three letters of the file name.
         Select Case LCase(Right(p.SelectedItems(d), 3))
@@ -823,9 +831,11 @@ arif:
         newPhoto = New System.Drawing.Bitmap(oldPhoto, CInt(O1), CInt(O2))
         ' Dir returns only the file name, so the output keeps the original name and extension.
         newPhoto.Save(tupian & "PicSize\" & Dir(p.SelectedItems(d).ToString), format)
+        newPhoto.Dispose()
+        oldPhoto.Dispose()
       Next
       MsgBox("转换完成", vbInformation, "友情提示")
-      Shell("explorer.exe /select, " & tupian & "PicSize\" & Dir(p.SelectedItems(0).ToString), vbMaximizedFocus)
+      Shell("explorer.exe /select, " & tupian & "PicSize\" & Dir(p.SelectedItems(1).ToString), vbMaximizedFocus)
     Else
       Exit Sub
     End If
@@ -874,7 +884,7 @@ arif:
       ' PicGeshi on the desktop is deleted with all its contents and recreated on every run.
       My.Computer.FileSystem.DeleteDirectory(tupian & "PicGeshi", FileIO.DeleteDirectoryOption.DeleteAllContents)
       My.Computer.FileSystem.CreateDirectory(tupian & "PicGeshi")
-      For d = 0 To p.SelectedItems.Count - 1
+      For d = 1 To p.SelectedItems.Count
         OpenFilePath = p.SelectedItems(d)
         ' The last four characters are taken as the extension: "photo.png" converted with .jpg
         ' becomes "photo.jpg" in PicGeshi.
@@ -895,9 +905,11 @@ arif:
         ' The image is redrawn at the same size; only the file format changes.
         newPhoto = New System.Drawing.Bitmap(oldPhoto, oldPhoto.Width, oldPhoto.Height)
         newPhoto.Save(DaoChu, format)
+        newPhoto.Dispose()
+        oldPhoto.Dispose()
       Next
       ' Explorer opens with the first converted file selected.
-      Shell("explorer.exe /select, " & tupian & "PicGeshi\" & Left(Dir(p.SelectedItems(0).ToString), Len(Dir(p.SelectedItems(0).ToString)) - 4) & GeShi, vbMaximizedFocus)
+      Shell("explorer.exe /select, " & tupian & "PicGeshi\" & Left(Dir(p.SelectedItems(1).ToString), Len(Dir(p.SelectedItems(1).ToString)) - 4) & GeShi, vbMaximizedFocus)
     Else
       Exit Sub
     End If

@@ -49,8 +49,7 @@ Public Class PPTToExcel
         Dim oSht As Excel.Worksheet
         Dim iValue As Integer
         Dim bCreated As Boolean
-        ' Stays in effect for the rest of this method: GetObject fails when no Excel instance is
-        ' running, and any later failing call is skipped instead of raised.
+        ' GetObject fails when no Excel instance is running; that failure alone is skipped.
         On Error Resume Next
         oXL = GetObject(, "excel.Application")
 
@@ -60,6 +59,8 @@ Public Class PPTToExcel
             oXL = CreateObject("excel.Application")
             bCreated = True
         End If
+        ' From here on, errors throw again.
+        On Error GoTo 0
         oXL.Visible = True
         oXL.Workbooks.Add()
         If CheckBox2.Checked = False Then
@@ -175,8 +176,9 @@ Public Class PPTToExcel
         oXL.Columns("A:Z").WrapText = True
         oXL.ScreenUpdating = True
 
-        ' iRow ends equal to the slide count; otherwise the workbook is closed unsaved.
-        If iRow > 2 Then
+        ' iRow ends equal to the slide count. Rows were written unless CheckBox1 held back the only
+        ' slide after the first; then the workbook is closed unsaved.
+        If iRow > 2 Or CheckBox1.Checked = False Then
             oXL.Visible = True
         Else
             If bCreated = True Then

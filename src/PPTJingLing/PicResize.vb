@@ -57,7 +57,7 @@ Public Class PicResize
             ' SelectedItems is 1-based, hence i + 1; the last three characters, lowercased, choose
             ' the encoder.
             Select Case (LCase(Strings.Right(pptsPath(i + 1), 3)))
-                Case "jpg"
+                Case "jpg", "peg"
                     imageFormat = ImageFormat.Jpeg
                 Case "png"
                     imageFormat = ImageFormat.Png
@@ -72,6 +72,8 @@ Public Class PicResize
             ' 1920x1080 at 50 gives 960x540.
             Dim newImage As New Bitmap(img, img.Width * scale, img.Height * scale)
             newImage.Save(wholePath & Dir(pptsPath(i + 1).ToString).ToString, imageFormat)
+            newImage.Dispose()
+            img.Dispose()
         Next
         MsgBox("图片缩放完毕！", vbInformation, "提醒")
         ' After the loop i is k + 1, the last selected file's 1-based index, so Explorer shows its

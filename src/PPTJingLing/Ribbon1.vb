@@ -123,7 +123,11 @@ Public Class Ribbon1
         ' Holding Ctrl launches the external program and skips the status and readiness checks
         ' below.
         If My.Computer.Keyboard.CtrlKeyDown Then
-            Shell("D:\Program Files\Microsoft Office\HeYingCe.exe", AppWinStyle.MaximizedFocus)
+            If IO.File.Exists("D:\Program Files\Microsoft Office\HeYingCe.exe") Then
+                Shell("D:\Program Files\Microsoft Office\HeYingCe.exe", AppWinStyle.MaximizedFocus)
+            Else
+                MsgBox("未找到 D:\Program Files\Microsoft Office\HeYingCe.exe", MsgBoxStyle.Information)
+            End If
             Exit Sub
         End If
 
@@ -159,11 +163,11 @@ Public Class Ribbon1
                 NewPPT = PowerPointHost.PptApp.Presentations.Add(Microsoft.Office.Core.MsoTriState.msoTrue)
                 PowerPointHost.PptApp.ActivePresentation.Slides.Add(1, Microsoft.Office.Interop.PowerPoint.PpSlideLayout.ppLayoutTitle)
 
-                TempString = .SelectedItems(0).ToString()
+                TempString = .SelectedItems(1).ToString()
 
                 With PowerPointHost.PptApp.ActivePresentation.Slides(1)
-                    .Shapes(1).TextFrame.TextRange.Text = Split(TempString, "")(UBound(Split(TempString, "")) - 1)
-                    .Shapes(2).TextFrame.TextRange.Text = Format(Today, "YYYY年MM月DD日")
+                    .Shapes(1).TextFrame.TextRange.Text = Split(TempString, IO.Path.DirectorySeparatorChar)(UBound(Split(TempString, IO.Path.DirectorySeparatorChar)) - 1)
+                    .Shapes(2).TextFrame.TextRange.Text = Format(Today, "yyyy年MM月dd日")
                 End With
 
                 For Each fs In .SelectedItems
@@ -192,10 +196,12 @@ Public Class Ribbon1
                         End With
                     End With
                 Next
+            Else
+                Exit Sub
             End If
         End With
 
-        ' This message runs whether or not the dialog was confirmed.
+        ' Reached only when the dialog was confirmed.
         MsgBox("图片已经全部插入到PPT中", MsgBoxStyle.Information, "抱歉")
     End Sub
 

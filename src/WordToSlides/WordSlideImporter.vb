@@ -24,9 +24,12 @@ Module WordSlideImporter
         ' through to starting a new Word.
         On Error Resume Next
         Dim wApp As Object
+        ' bCreated records whether Word was started here, so only that Word is quit.
+        Dim bCreated As Boolean
         wApp = GetObject(, "Word.Application")
         If Err.Number <> 0 Then
             wApp = CreateObject("Word.Application")
+            bCreated = True
         End If
         Dim wDoc As Word.Document
         Dim wPara As Word.Paragraph
@@ -53,14 +56,18 @@ Module WordSlideImporter
             .AllowMultiSelect = False
             .Filters.Add("Word文件(.doc)", "*.docx;*.doc", 1)
             If .Show <> 0 Then
-                wDoc = wApp.Documents.Open(.SelectedItems(0).ToString)
+                wDoc = wApp.Documents.Open(.SelectedItems(1).ToString)
                 ' The document must open with a "标题 1" paragraph. This runs before the length
                 ' check.
                 If wDoc.Paragraphs(1).Style.NameLocal <> "标题 1" Then
                     MsgBox("未发现标题，可能Word未编辑好，操作终止", vbInformation, "感谢支持")
+                    wDoc.Close(False)
+                    If bCreated Then wApp.Quit
                     Exit Sub
                 ElseIf wDoc.Paragraphs.Count < 4 Then
                     MsgBox("内容太少，操作终止", vbInformation, "感谢支持")
+                    wDoc.Close(False)
+                    If bCreated Then wApp.Quit
                     Exit Sub
                 Else
                     Dim NEW_PPT_APP As PPT.Presentation
@@ -91,14 +98,14 @@ Module WordSlideImporter
                         MsgBox("未发现标题，可能已经制作过PPT，操作终止", vbInformation, "感谢支持")
                         wDoc.Saved = True
                         wDoc.Close(False)
-                        wApp.Quit
+                        If bCreated Then wApp.Quit
                         NEW_PPT_APP.Close()
                         Exit Sub
                     Else                                                                            '空白
                         MsgBox("未发现标题，可能已经制作过PPT，操作终止", vbInformation, "感谢支持")
                         wDoc.Saved = True
                         wDoc.Close(False)
-                        wApp.Quit
+                        If bCreated Then wApp.Quit
                         NEW_PPT_APP.Close()
                         Exit Sub
 
@@ -181,7 +188,7 @@ Module WordSlideImporter
                                         KK = Len(.Text)
                                         ' The zero-length range after the last character acts as a
                                         ' caret, so setting its text appends rather than replaces.
-                                        PowerPointHost.Application.ActiveWindow.Selection.ShapeRange.TextFrame.TextRange.Characters(KK + 1, 0).Select        '只能选中空内容
+                                        .Characters(KK + 1, 0).Select        '只能选中空内容
                                         With PowerPointHost.Application.ActiveWindow.Selection.TextRange
                                             .Text = wPara.Range.Text
                                             .Paragraphs(.Paragraphs(-1, -1).Count, 1).Font.Size = 32
@@ -189,7 +196,7 @@ Module WordSlideImporter
 
                                     Else
                                         PowerPointHost.Application.ActiveWindow.Selection.SlideRange.Shapes(OPPT).TextFrame.TextRange.Text = PowerPointHost.Application.ActiveWindow.Selection.SlideRange.Shapes(OPPT).TextFrame.TextRange.Text & wPara.Range.Text
-                                        PowerPointHost.Application.ActiveWindow.Selection.SlideRange.Shapes(OPPT).TextFrame.TextRange.Paragraphs(.Count - 1, 1).Font.Size = 32
+                                        PowerPointHost.Application.ActiveWindow.Selection.SlideRange.Shapes(OPPT).TextFrame.TextRange.Paragraphs(PowerPointHost.Application.ActiveWindow.Selection.SlideRange.Shapes(OPPT).TextFrame.TextRange.Paragraphs(-1, -1).Count - 1, 1).Font.Size = 32
                                     End If
                                 End With
                             ElseIf wPara.Style.NameLocal = "标题 5" Then                 '副标题
@@ -211,14 +218,14 @@ Line2:
                     ' and copy side effects without a prompt.
                     wDoc.Saved = True
                     wDoc.Close(False)
-                    ' Quit also closes a Word instance that was already running before the import.
-                    wApp.Quit
+                    ' A Word instance that was already running before the import stays open.
+                    If bCreated Then wApp.Quit
                     PowerPointHost.FinishConversion()
                     PowerPointHost.Application.ActivePresentation.Slides(1).Select
                 End If
             Else
                 ' The file dialog was cancelled.
-                wApp.Quit
+                If bCreated Then wApp.Quit
                 Exit Sub
             End If
         End With

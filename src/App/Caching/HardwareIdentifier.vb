@@ -44,7 +44,7 @@ Namespace App.Caching
             Dim aaa As Byte() = EncryptStream(ms, True)
 
             Dim newPath As String = System.IO.Path.GetDirectoryName(filePath)
-            System.IO.Directory.CreateDirectory(newPath)
+            If newPath <> "" Then System.IO.Directory.CreateDirectory(newPath)
 
             Dim fs2 As New System.IO.FileStream(filePath, IO.FileMode.Create, IO.FileAccess.ReadWrite)
             fs2.Write(aaa, 0, aaa.Length)
@@ -365,7 +365,7 @@ Namespace App.Caching
 
                 ms.Close()
                 cryptostream.Close()
-                Return ms
+                Return New System.IO.MemoryStream(ms.ToArray)
 
             Catch
             End Try

@@ -59,7 +59,11 @@ Module ConverterLauncher
     Sub LaunchConverter()
 
         If My.Computer.Keyboard.CtrlKeyDown Then
-            Call Shell("D:\devuser\GitShare\PPTime.exe update", AppWinStyle.MaximizedFocus)
+            Try
+                Call Shell("D:\devuser\GitShare\PPTime.exe update", AppWinStyle.MaximizedFocus)
+            Catch ex As FileNotFoundException
+                MsgBox(ex.Message, vbInformation)
+            End Try
         Else
             ' Exits silently, with no message, when this setting differs; RefreshStatus applies
             ' the same test.
