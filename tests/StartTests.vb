@@ -5,9 +5,9 @@ Public Class StartTests
     Public Sub ThisAddIn_Startup_SetsBothGlobals()
         Dim started As PPTJingLing.ThisAddIn = TestHost.AddIn
         Assert.Same(started, PPTJingLing.Globals.ThisAddIn)
-        Assert.Same(started, Global.Globals.Namespace.AddInGlobals.ThisAddIn)
+        Assert.Same(started, Global.Globals.AddInGlobals.ThisAddIn)
         Assert.NotNull(PPTJingLing.Globals.Factory)
-        Assert.Same(PPTJingLing.Globals.Factory, Global.Globals.Namespace.AddInGlobals.GetFactory())
+        Assert.Same(PPTJingLing.Globals.Factory, Global.Globals.AddInGlobals.GetFactory())
     End Sub
 
     <Fact>

@@ -15,12 +15,12 @@ Public Class ThisAddIn
     Private Sub ThisAddIn_Startup(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Startup
         Globals.ThisAddIn = Me
         Globals.Factory = _factory
-        Global.Globals.Namespace.AddInGlobals.ThisAddIn = Me
-        Global.Globals.Namespace.AddInGlobals.SetFactory(_factory)
+        Global.Globals.AddInGlobals.ThisAddIn = Me
+        Global.Globals.AddInGlobals.SetFactory(_factory)
     End Sub
 
     Protected Overrides Function CreateRibbonObjects() As Microsoft.Office.Tools.Ribbon.RibbonBase()
-        Return New Microsoft.Office.Tools.Ribbon.RibbonBase() {Global.Globals.Namespace.AddInGlobals.GetRibbon().Ribbon1}
+        Return New Microsoft.Office.Tools.Ribbon.RibbonBase() {Global.Globals.AddInGlobals.GetRibbon().Ribbon1}
     End Function
 End Class
 End Namespace

@@ -1,4 +1,4 @@
-Namespace Globals.[Namespace]
+Namespace Globals
 
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Tools.Office.ProgrammingModel.dll", "14.0.0.0"), _
  Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
