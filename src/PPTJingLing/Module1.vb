@@ -64,7 +64,7 @@ Module Module1
         With app.ActivePresentation.SlideMaster
           ' Removing the old shape first keeps at most one 水印 on the master.
           .Shapes("水印").Delete()
-          .Shapes.AddTextbox(1, 496.125, 428.75, 181.375, 28.875).Select()
+          .Shapes.AddTextbox(Microsoft.Office.Core.MsoTextOrientation.msoTextOrientationHorizontal, 496.125, 428.75, 181.375, 28.875).Select()
           ' The name 水印 is how shanchu and later runs find the watermark; it must stay identical
           ' in every branch.
           app.ActiveWindow.Selection.ShapeRange.Name = "水印"
@@ -84,7 +84,7 @@ Module Module1
         app.ActiveWindow.ViewType = 9
         Exit Sub
       End If
-      Dim dl As Microsoft.Office.Core.FileDialog = app.FileDialog(3)
+      Dim dl As Microsoft.Office.Core.FileDialog = app.FileDialog(Microsoft.Office.Core.MsoFileDialogType.msoFileDialogFilePicker)
       dl.Filters.Add("图片文件", "*.jpg;*.bmp;*.gif;*.png", 1)
       If dl.Show Then
         app.ActiveWindow.ViewType = 2
@@ -95,7 +95,7 @@ Module Module1
         With app.ActivePresentation.SlideMaster
           .Shapes("水印").Delete()
           ' The picture is inserted at its pixel size, then resized and moved below.
-          .Shapes.AddPicture(dl.SelectedItems(1), 0, -1, 790, 400, w, h).Select()
+          .Shapes.AddPicture(dl.SelectedItems(1), Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, 790, 400, w, h).Select()
           app.ActiveWindow.Selection.ShapeRange.Name = "水印"
           With app.ActiveWindow.Selection.ShapeRange
             .Width = 140
@@ -132,7 +132,7 @@ Module Module1
           app.ActiveWindow.ViewType = 2
           With app.ActivePresentation.SlideMaster
             .Shapes("水印").Delete()
-            .Shapes.AddTextbox(1, 496.125, 428.75, 181.375, 28.875).Select()
+            .Shapes.AddTextbox(Microsoft.Office.Core.MsoTextOrientation.msoTextOrientationHorizontal, 496.125, 428.75, 181.375, 28.875).Select()
             app.ActiveWindow.Selection.ShapeRange.Name = "水印"
             With app.ActiveWindow.Selection.TextRange
               .Text = Text1
@@ -150,7 +150,7 @@ Module Module1
           app.ActiveWindow.ViewType = 8
           app.ActiveWindow.ViewType = 9
         Else
-          Dim dl As Microsoft.Office.Core.FileDialog = app.FileDialog(3)
+          Dim dl As Microsoft.Office.Core.FileDialog = app.FileDialog(Microsoft.Office.Core.MsoFileDialogType.msoFileDialogFilePicker)
           dl.Filters.Add("图片文件", "*.jpg;*.bmp;*.gif;*.png", 1)
           If dl.Show Then
             app.ActiveWindow.ViewType = 2
@@ -160,7 +160,7 @@ Module Module1
             zp.Dispose()
             With app.ActivePresentation.SlideMaster
               .Shapes("水印").Delete()
-              .Shapes.AddPicture(dl.SelectedItems(1), 0, -1, 790, 400, w, h).Select()
+              .Shapes.AddPicture(dl.SelectedItems(1), Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, 790, 400, w, h).Select()
               app.ActiveWindow.Selection.ShapeRange.Name = "水印"
               With app.ActiveWindow.Selection.ShapeRange
                 .Width = 140
@@ -196,7 +196,7 @@ Module Module1
               bll.Select()
               With bll
                 .Shapes("水印").Delete()
-                .Shapes.AddTextbox(1, 496.125, 428.75, 181.375, 28.875).Select()
+                .Shapes.AddTextbox(Microsoft.Office.Core.MsoTextOrientation.msoTextOrientationHorizontal, 496.125, 428.75, 181.375, 28.875).Select()
                 app.ActiveWindow.Selection.ShapeRange.Name = "水印"
                 With app.ActiveWindow.Selection.TextRange
                   .Text = Text1
@@ -214,7 +214,7 @@ Module Module1
           app.ActiveWindow.ViewType = 1
           app.ActiveWindow.ViewType = 9
         Else
-          Dim dl As Microsoft.Office.Core.FileDialog = app.FileDialog(3)
+          Dim dl As Microsoft.Office.Core.FileDialog = app.FileDialog(Microsoft.Office.Core.MsoFileDialogType.msoFileDialogFilePicker)
           dl.Filters.Add("图片文件", "*.jpg;*.bmp;*.gif;*.png", 1)
           If dl.Show Then
             app.ActiveWindow.ViewType = 2
@@ -228,7 +228,7 @@ Module Module1
                 bll.Select()
                 With bll
                   .Shapes("水印").Delete()
-                  .Shapes.AddPicture(dl.SelectedItems(1), 0, -1, 790, 400, w, h).Select()
+                  .Shapes.AddPicture(dl.SelectedItems(1), Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, 790, 400, w, h).Select()
                   app.ActiveWindow.Selection.ShapeRange.Name = "水印"
                   With app.ActiveWindow.Selection.ShapeRange
                     .Width = 140
@@ -342,7 +342,7 @@ Module Module1
       TC = "Text Placeholder 2"
     End If
     On Error GoTo 0
-    Dim p As Microsoft.Office.Core.FileDialog = app.FileDialog(3)
+    Dim p As Microsoft.Office.Core.FileDialog = app.FileDialog(Microsoft.Office.Core.MsoFileDialogType.msoFileDialogFilePicker)
     p.AllowMultiSelect = False
     p.Filters.Add("word文件", "*.doc;*.docx", 1)
     If p.Show Then
@@ -640,7 +640,7 @@ arif:
       ' Each image becomes a slide on custom layout 7 of the new presentation, with the picture
       ' covering the whole slide. The file is deleted once it is inserted.
       Dim slide As PowerPoint.Slide = ppt.Slides.AddSlide(cc, ppt.SlideMaster.CustomLayouts(7))
-      slide.Shapes.AddPicture(d, 0, -1, 0, 0, ppt.PageSetup.SlideWidth, ppt.PageSetup.SlideHeight)
+      slide.Shapes.AddPicture(d, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, 0, 0, ppt.PageSetup.SlideWidth, ppt.PageSetup.SlideHeight)
       slide = Nothing
       Kill(d)
     Next
@@ -704,7 +704,7 @@ arif:
     End If
     On Error Resume Next
     ' Dialog type 4 picks a folder; type 3 elsewhere picks files.
-    Dim dl As Microsoft.Office.Core.FileDialog = app.FileDialog(4), bg As String
+    Dim dl As Microsoft.Office.Core.FileDialog = app.FileDialog(Microsoft.Office.Core.MsoFileDialogType.msoFileDialogFolderPicker), bg As String
     If dl.Show Then
       bg = dl.SelectedItems(1)
     Else
@@ -804,7 +804,7 @@ arif:
     ' PicSize on the desktop is deleted with all its contents and recreated on every run.
     My.Computer.FileSystem.DeleteDirectory(tupian & "PicSize", FileIO.DeleteDirectoryOption.DeleteAllContents)
     My.Computer.FileSystem.CreateDirectory(tupian & "PicSize")
-    Dim p As Microsoft.Office.Core.FileDialog = app.FileDialog(3)
+    Dim p As Microsoft.Office.Core.FileDialog = app.FileDialog(Microsoft.Office.Core.MsoFileDialogType.msoFileDialogFilePicker)
     p.ButtonName = "我选好了"
     p.Title = "请选择图片"
     p.AllowMultiSelect = True
@@ -871,7 +871,7 @@ arif:
     End While
     GeShi = Choose(p1, ".jpg", ".png", ".bmp")
     '--用于设置文件图片的格式，自己可以修改相关代码，就可以把所有格式转化为自己想要的格式。
-    Dim p As Microsoft.Office.Core.FileDialog = app.FileDialog(3)
+    Dim p As Microsoft.Office.Core.FileDialog = app.FileDialog(Microsoft.Office.Core.MsoFileDialogType.msoFileDialogFilePicker)
     p.Title = "请选择需要转换格式的图片文件"
     p.ButtonName = "我选好图片了"
     p.AllowMultiSelect = True

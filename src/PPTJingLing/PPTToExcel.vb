@@ -99,9 +99,8 @@ Public Class PPTToExcel
                                 oSht.Paste()
                                 oXL.Selection.Left = oXL.Cells(iRow, iValue + 1).Left + 1
                                 oXL.Selection.Top = oXL.Cells(iRow, iValue + 1).Top + 1
-                                ' -1 turns the lock on, so setting Width rescales Height in
-                                ' proportion.
-                                oXL.Selection.ShapeRange.LockAspectRatio = -1
+                                ' With the lock on, setting Width rescales Height in proportion.
+                                oXL.Selection.ShapeRange.LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
                                 oXL.Selection.Width = iTT
                                 ' Row height tracks the set width, e.g. 80 gives 82 points.
                                 oSht.Cells(iRow, 1).RowHeight = iTT + 2
@@ -156,7 +155,7 @@ Public Class PPTToExcel
                                 oSht.Paste()
                                 oXL.Selection.Left = oXL.Cells(iRow, iValue + 2).Left + 1
                                 oXL.Selection.Top = oXL.Cells(iRow, iValue + 2).Top + 1
-                                oXL.Selection.ShapeRange.LockAspectRatio = -1
+                                oXL.Selection.ShapeRange.LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
                                 oXL.Selection.Width = iTT
                                 oSht.Cells(iRow, 1).RowHeight = iTT + 2
 

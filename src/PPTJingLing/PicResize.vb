@@ -71,14 +71,14 @@ Public Class PicResize
             img = System.Drawing.Image.FromFile(pptsPath(i + 1))
             ' 1920x1080 at 50 gives 960x540.
             Dim newImage As New Bitmap(img, img.Width * scale, img.Height * scale)
-            newImage.Save(wholePath & Dir(pptsPath(i + 1).ToString).ToString, imageFormat)
+            newImage.Save(wholePath & Dir(pptsPath(i + 1).ToString), imageFormat)
             newImage.Dispose()
             img.Dispose()
         Next
         MsgBox("图片缩放完毕！", vbInformation, "提醒")
         ' After the loop i is k + 1, the last selected file's 1-based index, so Explorer shows its
         ' copy.
-        Shell("Explorer.exe " & Chr(34) & wholePath & Dir(pptsPath(i).ToString).ToString & Chr(34), AppWinStyle.MaximizedFocus)
+        Shell("Explorer.exe " & Chr(34) & wholePath & Dir(pptsPath(i).ToString) & Chr(34), AppWinStyle.MaximizedFocus)
         Me.Close()
     End Sub
 

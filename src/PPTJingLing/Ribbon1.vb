@@ -143,7 +143,7 @@ Public Class Ribbon1
         On Error Resume Next
         ' On Error Resume Next is in force from here, so a failing step, such as a file AddPicture
         ' cannot read, is skipped and the loop carries on with the next file.
-        Dim fs, NewPPT
+        Dim fs
         ' Slide 1 holds the title slide, so picture slides start at index 2. For example, three
         ' pictures fill slides 2, 3 and 4.
         Dim myFirstInsertNum As Object = 1
@@ -160,7 +160,7 @@ Public Class Ribbon1
             ' presentation.
             If .Show = -1 Then
                 '新建一个PPT
-                NewPPT = PowerPointHost.PptApp.Presentations.Add(Microsoft.Office.Core.MsoTriState.msoTrue)
+                PowerPointHost.PptApp.Presentations.Add(Microsoft.Office.Core.MsoTriState.msoTrue)
                 PowerPointHost.PptApp.ActivePresentation.Slides.Add(1, Microsoft.Office.Interop.PowerPoint.PpSlideLayout.ppLayoutTitle)
 
                 TempString = .SelectedItems(1).ToString()
