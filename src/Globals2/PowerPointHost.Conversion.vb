@@ -10,7 +10,7 @@ Partial Friend Module PowerPointHost
         Dim shp As PowerPoint.Shape
         Dim 图片文件 As String
         Dim 文字 As String
-        With PptApp.ActiveWindow.Selection
+        With Application.ActiveWindow.Selection
             ' Only a picture selected as a shape counts; the first of the selection is read.
             If .Type <> PowerPoint.PpSelectionType.ppSelectionShapes OrElse .ShapeRange(1).Type <> MsoShapeType.msoPicture Then
                 MsgBox("请先选择一张图片！", vbInformation, "提示")
@@ -128,7 +128,7 @@ Partial Friend Module PowerPointHost
 
     ''' <summary>The files chosen in the file picker, or Nothing when it is cancelled.</summary>
     Private Function 选择文件(ByVal 标题 As String, ByVal 类型 As String, ByVal 扩展名 As String, ByVal 多选 As Boolean) As List(Of String)
-        With PptApp.FileDialog(MsoFileDialogType.msoFileDialogFilePicker)
+        With Application.FileDialog(MsoFileDialogType.msoFileDialogFilePicker)
             .AllowMultiSelect = 多选
             .Title = 标题
             .Filters.Clear()
